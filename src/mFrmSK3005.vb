@@ -231,7 +231,7 @@ Public Class mFrmSK3005
             '画面オン表示
             .CntHP.mcntHP_Init()
             .CntHP.mcntHP_NAME(0) = gHeaderTitle
-            .CntHP.mcntHP_NAME(1) = gstrName
+            .CntHP.mcntHP_NAME(1) = gstrIni名称
             .CntHP.mcntHP_NAME(2) = gstrVER
             .CntHP.mcntHP_NAME(3) = "店舗番号:"
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
@@ -336,6 +336,8 @@ Public Class mFrmSK3005
             'プリント範囲画面オン
             .ShowDialog()
 
+            ' Mono does not close a disabled form.
+            Me.Enabled = True
             Me.Close()
         End With
 
@@ -1512,7 +1514,7 @@ Public Class mFrmSK3005
 
             ' A result of -1 means the query failed and 0 means no product matched. In both cases
             ' the work table and main table are left without product rows.
-            If intControlCount > 0 Then
+            If intControlCount >= 0 Then
                 .CntFP.mcntFPintPbar(1) += 1
                 .CntFP.cntsubFP_Disp(6)
                 If FncTANAKAN_Set() = True Then
