@@ -1,0 +1,125 @@
+Public Class KeyTests
+    <Fact>
+    Public Sub F3_PutsTheInitialValuesBackAfterAWrongRange()
+        Start()
+        Try
+            Type(Dlg.txt委託From, "5")
+            Type(Dlg.txt委託To, "3")
+            Assert.True(Dlg.mblnERR_On)
+            Assert.StartsWith("委託を設定してください。", Dlg.CntFP.mcntFPstrMsg)
+            Key(3)
+            Assert.Equal({"0", "9"}, {Dlg.txt委託From.Text, Dlg.txt委託To.Text})
+            Assert.False(Dlg.mblnERR_On)
+            Assert.Equal(101, CInt(Dlg.ActiveControl.Tag))
+        Finally
+            Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub WrongDate_ShowsTheGuide_AndOutputKeysRefuseWithMessage17()
+        Start()
+        Try
+            Type(Dlg.txt年月日From, "20260230")
+            Assert.Equal("2026/02/30", Dlg.txt年月日From.Text)
+            Assert.StartsWith("仕入期間を設定してください。", Dlg.CntFP.mcntFPstrMsg)
+            Key(5)
+            Assert.Equal("入力内容に誤りがあります。確認してください。", Dlg.CntFP.mcntFPstrMsg)
+            Assert.DoesNotContain(OpenForms(), Function(f) TypeOf f Is mFrmRptPrint)
+            Type(Dlg.txt年月日From, "20260228")
+            Assert.False(Dlg.mblnERR_On)
+        Finally
+            Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ShiftF1_ChangesTheStaff_AndF1KeepsItOverARestart()
+        Start()
+        Try
+            Key(13)
+            Dim f = WaitForm(Of FrmMs_Get.mFrmMs_Get)()
+            f.Invoke(Sub()
+                         Dim lst = CType(f.Controls("lstMs"), ListView)
+                         lst.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "7").Selected = True
+                         CType(f.Controls("btnOK"), Button).PerformClick()
+                     End Sub)
+            Settle()
+            Assert.Equal("7", Dlg.CntHP.mcntHP_NAME(8))
+            Quit()
+            Assert.Contains("<Xml担当者>7</Xml担当者>", IO.File.ReadAllText(IniFile, SJIS))
+            Start()
+            Assert.Equal("7", Dlg.CntHP.mcntHP_NAME(8))
+        Finally
+            Quit()
+            Setting("Xml担当者", "1")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ShiftF5_ChangesThePrinter_ForF6AndTheNextStart()
+        Dim strSpool = IO.Path.Combine(Folder, "spool", "TestPrinter")
+        If IO.Directory.Exists(strSpool) Then IO.Directory.Delete(strSpool, True)
+        Start()
+        Try
+            Key(17)
+            Dim f = WaitForm(Of FrmSK3005_設定)()
+            f.Invoke(Sub()
+                         f.Controls("cmbPrinter").Text = "TestPrinter"
+                         CType(f.Controls("btnOK"), Button).PerformClick()
+                     End Sub)
+            Settle()
+            Assert.Equal("TestPrinter", Dlg.CntHP.mcntHP_NAME(11))
+            ConfirmLists()
+            Key(6)
+            Assert.Single(IO.Directory.GetFiles(strSpool, "*.pdf"))
+            Quit()
+            Start()
+            Assert.Equal("TestPrinter", Dlg.CntHP.mcntHP_NAME(11))
+        Finally
+            Quit()
+            IO.File.Delete(DefFile)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NoData_ShowsMessage39()
+        Start()
+        Try
+            Type(Dlg.txt委託From, "9")
+            Type(Dlg.txt委託To, "9")
+            ConfirmLists()
+            Key(8)
+            Dim f = WaitForm(Of Form)("MessageBoxForm")
+            Assert.Equal("抽出結果、該当するデータがありません。", MessageText(f))
+            f.Invoke(Sub() f.Close())
+            Settle()
+            Assert.DoesNotContain(OpenForms(), Function(x) x.GetType().Name = "DialogForm")
+        Finally
+            Quit()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FailedSql_IsLoggedWithItsQuery()
+        Dim strLog = IO.Path.Combine(Folder, "LOG", "SK_LOG.txt")
+        IO.File.Delete(strLog)
+        Sql("DELETE FROM TANAKAN; ALTER TABLE SYOHN RENAME TO SYOHN_X")
+        Start()
+        Try
+            ConfirmLists()
+            Key(8)
+            Dim f = WaitForm(Of Form)("MessageBoxForm")
+            f.Invoke(Sub() f.Close())
+            Settle()
+            Assert.Contains(IO.File.ReadAllLines(strLog, SJIS), Function(l) l.Contains(",SK3005,ERR,") AndAlso l.Contains("FROM SYOHN A"))
+        Finally
+            Sql("ALTER TABLE SYOHN_X RENAME TO SYOHN")
+            Quit()
+        End Try
+    End Sub
+
+    Private Function MessageText(ByVal f As Form) As String
+        Return CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
+    End Function
+End Class
