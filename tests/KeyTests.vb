@@ -119,6 +119,39 @@ Public Class KeyTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub FixedStore_IsTheOnlyStoreOutput()
+        Dim strOld = Setting("Xml処理店舗", "2")
+        Start(False)
+        Try
+            Assert.True(Dlg.txt店舗From.ReadOnly)
+            ConfirmLists()
+            Assert.Equal({"2", "99999"}, Csv().Skip(3).Select(Function(l) Split(l, ",")(0)).Distinct())
+        Finally
+            Quit()
+            Setting("Xml処理店舗", strOld)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveDialog_CancelAndOtherExtension_AreReported()
+        Start()
+        Try
+            ConfirmLists()
+            Key(8)
+            Dim f = WaitForm(Of Form)("DialogForm")
+            f.Invoke(Sub() Find(Of Button)(f, Function(b) b.Text = "Cancel").PerformClick())
+            Settle()
+            Assert.Equal("キャンセルしました。", Dlg.CntFP.mcntFPstrMsg)
+            Key(8)
+            SaveAs(IO.Path.Combine(IO.Path.GetTempPath(), "sk3005.txt"))
+            Assert.Equal("ファイルを書き出せませんでした。", Dlg.CntFP.mcntFPstrMsg)
+            Assert.False(IO.File.Exists(IO.Path.Combine(IO.Path.GetTempPath(), "sk3005.txt")))
+        Finally
+            Quit()
+        End Try
+    End Sub
+
     Private Function MessageText(ByVal f As Form) As String
         Return CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f))
     End Function
