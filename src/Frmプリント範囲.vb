@@ -631,6 +631,10 @@ Namespace Frmプリント範囲
                     sub入力チェック(0)
             End Select
             RaiseEvent Frmプリント範囲_Out(intN)
+            'Mono の MessageBox は閉じてもオーナーを残し、そのファイナライザーが別スレッドから本画面を組み直して落ちるため外す
+            For Each frm As Form In Me.OwnedForms
+                If Not frm.Visible Then frm.Owner = Nothing
+            Next
         End Sub
 
         Private Sub sub初期値_Set()

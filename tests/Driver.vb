@@ -10,9 +10,6 @@ Public Module Driver
     Private ReadOnly mqueUI As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private mblnRunning As Boolean
     Private mblnBusy As Boolean
-    ' Forms of earlier runs stay referenced, as in a process that runs the program once: Mono's finalizer of a
-    ' form whose owner is already collected fails.
-    Private ReadOnly mlstKept As New List(Of Object)
 
     Sub New()
         Control.CheckForIllegalCrossThreadCalls = False
@@ -37,7 +34,6 @@ Public Module Driver
         mblnRunning = True
         mqueUI.Add(Sub()
                        Try
-                           mlstKept.AddRange({gFrmMs_Get, gFrmプリント範囲, gFrm集計明細})
                            gobjCommDB = New clsCommDB.mclsCommDB : gobjTENPO = New clsTENPO.mclsTENPO
                            gobjBUMON = New clsBUMON.mclsBUMON : gobjTANTO = New clsTANTO.mclsTANTO
                            gobjSYSTM = New clsSYSTM.mclsSYSTM : gobjSNAME = New clsSNAME.mclsSNAME

@@ -95,6 +95,9 @@ Public Class KeyTests
             f.Invoke(Sub() f.Close())
             Settle()
             Assert.DoesNotContain(OpenForms(), Function(x) x.GetType().Name = "DialogForm")
+            ' The closed message box is finalized without laying out the dialog from the finalizer thread.
+            GC.Collect()
+            GC.WaitForPendingFinalizers()
         Finally
             Quit()
         End Try
