@@ -1513,7 +1513,8 @@ Public Class mFrmSK3005
             intControlCount = FncSQL_DataTable_EXEC(strSELECT_SQL, gdtbWork)
 
             ' A result of -1 means the query failed and 0 means no product matched. In both cases
-            ' the work table and main table are left without product rows.
+            ' the work table and main table are left without product rows. With 0 the terminal's
+            ' work rows are still rewritten (to none), so the passes find none from an earlier run.
             If intControlCount >= 0 Then
                 .CntFP.mcntFPintPbar(1) += 1
                 .CntFP.cntsubFP_Disp(6)
