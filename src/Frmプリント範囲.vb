@@ -452,6 +452,16 @@ Namespace Frmプリント範囲
 
         Private Sub btnList_Enter(ByVal sender As Object, ByVal e As EventArgs)
             RaiseEvent Frmプリント範囲_Got(CInt(CType(sender, Control).Tag))
+            subFocus_Back()
+        End Sub
+
+        'ウィンドウマネージャーがないと、Mono はモーダル画面を閉じてもキー入力をこの画面に戻さないため、入力中の欄に置き直す
+        Private Sub subFocus_Back()
+            Dim ctl As Control = Me.ActiveControl
+            Do While TypeOf ctl Is ContainerControl AndAlso CType(ctl, ContainerControl).ActiveControl IsNot Nothing
+                ctl = CType(ctl, ContainerControl).ActiveControl
+            Loop
+            If ctl IsNot Nothing AndAlso Not ctl.Focused Then ctl.Focus()
         End Sub
 
         Private Sub txt_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
@@ -504,6 +514,7 @@ Namespace Frmプリント範囲
                 If gFrmMs_Get.ShowDialog() = DialogResult.OK Then
                     txt.Text = Format(gFrmMs_Get.mlngCD, "#0")
                 End If
+                subFocus_Back()
             End If
         End Sub
 
@@ -635,6 +646,7 @@ Namespace Frmプリント範囲
             For Each frm As Form In Me.OwnedForms
                 If Not frm.Visible Then frm.Owner = Nothing
             Next
+            subFocus_Back()
         End Sub
 
         Private Sub sub初期値_Set()

@@ -60,11 +60,12 @@ Namespace Frm集計明細
             gblnFrmDisp = False : gblnTanaJanFlag = False
         End Sub
 
-        ' Close は Shown の処理が終わってから行う(Mono では Shown の中で閉じると、同じインスタンスの
-        ' 次の ShowDialog で Shown が起きない)。
+        ' 閉じるのは Shown の処理が終わってから DialogResult で行う(Mono では Shown の中で閉じると、同じ
+        ' インスタンスの次の ShowDialog で Shown が起きず、ウィンドウマネージャーの下では最小化した画面が
+        ' Close で閉じない)。
         Private Sub mFrm集計明細_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
             sub集計()
-            BeginInvoke(New MethodInvoker(AddressOf Close))
+            BeginInvoke(New MethodInvoker(Sub() DialogResult = DialogResult.OK))
         End Sub
 
         Private Sub sub集計()

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' 在庫リストの出力。gintPrintType 1: プレビュー（閉じるまで表示）、2: gstrPrinterNm へ即印字、
-''' 3: gobjCommDB.mstrCSV_Write_File_Name へ PDF 出力。2 と 3 は終わると自分で閉じる。
+''' 3: gobjCommDB.mstrCSV_Write_File_Name へ PDF 出力。2 と 3 は終わると自分で閉じる(Close は
+''' ウィンドウマネージャーがまだ前の画面をアクティブにしている間は効かないので DialogResult で閉じる)。
 ''' </summary>
 Public Class mFrmRptPrint
     Inherits Form
@@ -39,11 +40,11 @@ Public Class mFrmRptPrint
                 mViewer.Focus()
             Case 2    '即印字
                 rpt.Document.Print(gstrPrinterNm)
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
             Case 3    'PDF出力
                 Dim objPdf As New Global.ActiveReports.PdfExport.PdfExport
                 objPdf.Export(rpt.Document, gobjCommDB.mstrCSV_Write_File_Name)
-                Me.Close()
+                Me.DialogResult = DialogResult.OK
         End Select
     End Sub
 

@@ -65,15 +65,17 @@ Public Class OutputTests
     End Sub
 
     <Fact>
-    Public Sub F6_PrintsIntoTheSpoolOfTheDefinitionsPrinter()
+    Public Sub F6_PrintsIntoTheSpoolOfTheDefinitionsPrinter_EachTime()
         Dim strSpool = IO.Path.Combine(Folder, "spool", "FinePrint 2000")
         If IO.Directory.Exists(strSpool) Then IO.Directory.Delete(strSpool, True)
         Start()
         Try
             ConfirmLists()
             Key(6)
-            Dim strFile = IO.Directory.GetFiles(strSpool, "*.pdf").Single()
-            Assert.Contains("リネンパンツ 紺 M", PdfText(strFile))
+            Key(6)
+            Dim strFiles = IO.Directory.GetFiles(strSpool, "*.pdf")
+            Assert.Equal(2, strFiles.Length)
+            Assert.Contains("リネンパンツ 紺 M", PdfText(strFiles(1)))
         Finally
             Quit()
         End Try
