@@ -1,6 +1,7 @@
 ''' <summary>
 ''' 設定（Shift+F5）: 画面定義ファイルのプリンターを変える。OK で定義ファイルの Xmlプリンター と gstrPrinterNm に書き、
-''' ヘッダーの表示も変える。キャンセルは何も変えない。
+''' ヘッダーの表示も変える。キャンセルは何も変えない。閉じるのは DialogResult で(ウィンドウマネージャーが
+''' まだ前の画面をアクティブにしていると Close は効かない)。
 ''' </summary>
 Public Class FrmSK3005_設定
     Inherits Form
@@ -57,11 +58,11 @@ Public Class FrmSK3005_設定
         gstrPrinterNm = mXml画面定義.Xmlプリンター
         gFrmプリント範囲.CntHP.mcntHP_NAME(11) = gstrPrinterNm
         gFrmプリント範囲.CntHP.mcntHP_Disp()
-        Me.Close()
+        Me.DialogResult = DialogResult.OK
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
-        Me.Close()
+        Me.DialogResult = DialogResult.Cancel
     End Sub
 
 End Class

@@ -10,6 +10,7 @@ Public Module Driver
     Private ReadOnly mqueUI As New System.Collections.Concurrent.BlockingCollection(Of Action)
     Private mblnRunning As Boolean
     Private mblnBusy As Boolean
+    Private mblnShown As Boolean
 
     Sub New()
         Control.CheckForIllegalCrossThreadCalls = False
@@ -31,7 +32,7 @@ Public Module Driver
 
     ''' <summary>Starts the program with the module's objects new, as at a process start, and waits for its dialog.</summary>
     Public Sub Start(Optional ByVal blnStoreList As Boolean = True)
-        mblnRunning = True
+        mblnRunning = True : mblnShown = False
         mqueUI.Add(Sub()
                        Try
                            gobjCommDB = New clsCommDB.mclsCommDB : gobjTENPO = New clsTENPO.mclsTENPO
@@ -39,6 +40,7 @@ Public Module Driver
                            gobjSYSTM = New clsSYSTM.mclsSYSTM : gobjSNAME = New clsSNAME.mclsSNAME
                            gobjSYOHN = New clsSYOHN.mclsSYOHN : gobjTANAKAN = New clsTANAKAN.mclsTANAKAN
                            gFrmMs_Get = New FrmMs_Get.mFrmMs_Get : gFrmプリント範囲 = New Frmプリント範囲.mFrmプリント範囲
+                           AddHandler gFrmプリント範囲.Shown, Sub() mblnShown = True
                            gFrm集計明細 = New Frm集計明細.mFrm集計明細 : mcnnMate = New Npgsql.NpgsqlConnection
                            gdtbMain = New DataTable : gdtbWork = New DataTable
                            mFrmSK3005.Main()
@@ -46,7 +48,9 @@ Public Module Driver
                            mblnRunning = False
                        End Try
                    End Sub)
-        WaitFor(Function() gFrmプリント範囲 IsNot Nothing AndAlso gFrmプリント範囲.Visible)
+        'Visible comes before the dialog has loaded; what is posted after Shown runs once its start is done
+        WaitFor(Function() mblnShown)
+        Post(Sub() mblnShown = True)
         If blnStoreList Then Pick(Of Frm自由選択.mFrm店舗選択)()
     End Sub
 
@@ -77,11 +81,14 @@ Public Module Driver
         Loop
     End Function
 
-    ''' <summary>Waits for an open form whose type is T, or whose type name is strType.</summary>
+    'Mono's flag for a form whose Shown has run: before it, Visible is set but the form may not have loaded
+    Private ReadOnly mfldShown As Reflection.FieldInfo = GetType(Form).GetField("shown_raised", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+    ''' <summary>Waits for a shown form whose type is T, or whose type name is strType.</summary>
     Public Function WaitForm(Of T As Form)(Optional ByVal strType As String = Nothing) As T
         Dim f As Form = Nothing
         WaitFor(Function()
-                    f = OpenForms().FirstOrDefault(Function(x) If(strType Is Nothing, TypeOf x Is T, x.GetType().Name = strType))
+                    f = OpenForms().FirstOrDefault(Function(x) CBool(mfldShown.GetValue(x)) AndAlso If(strType Is Nothing, TypeOf x Is T, x.GetType().Name = strType))
                     Return f IsNot Nothing
                 End Function)
         Return CType(f, T)
