@@ -361,7 +361,8 @@ Public Class RptSK3005_Out
         ' "#######0" prints the sequence with no padding, and zero still prints as "0".
         Fields("SEQ").Value = Format(gobjCommDB.mintPrintSEQ_999, "#######0")
         Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
-        ' The progress bar's first slot is given mintDitailMax as its maximum.
+        ' The progress bar's first slot is given the number of detail rows as its maximum.
+        mintDitailMax = mintDataMax
         gcntFP.mcntFPintPbar(0) = mintDitailMax
     End Sub
 

@@ -180,7 +180,7 @@ End Namespace
 Namespace clsTANAKAN
     Public Class mclsTANAKAN
         Public mcnnMate As OracleConnection
-        Public mtrnOracle As OracleTransaction     '呼出し元が開始・コミットする
+        Public mtrnOracle As OracleTransaction     '呼出し元が開始・コミット・ロールバックする
         Public mintKAISYA As Integer
         Public mintTENPO As Integer
         Public mintTNMTNO As Integer                '端末
@@ -201,13 +201,9 @@ Namespace clsTANAKAN
                                    "VALUES (:KAISYA, :TENPO, :TNMTNO, :TTENPO, :TBUMON, :TJAN, :TYOU, :TANA)")
         End Function
 
-        ' 失敗時、呼出し元はコミットもロールバックもしないため、ここでロールバックする
-        ' (PostgreSQL ではエラー後のトランザクションは以後のコマンドをすべて拒否する)。
         Private Function fncTANAKAN_Exec(ByVal strSQL As String) As Boolean
-            If fncMaster_Exec(mcnnMate, strSQL, Nothing, "KAISYA", mintKAISYA, "TENPO", mintTENPO, "TNMTNO", mintTNMTNO, "TTENPO", mintTTENPO,
-                              "TBUMON", mintTBUMON, "TJAN", mlngTJAN, "TYOU", mintTYOU, "TANA", mintTANA) Then Return True
-            mtrnOracle.Rollback()
-            Return False
+            Return fncMaster_Exec(mcnnMate, strSQL, Nothing, "KAISYA", mintKAISYA, "TENPO", mintTENPO, "TNMTNO", mintTNMTNO, "TTENPO", mintTTENPO,
+                                  "TBUMON", mintTBUMON, "TJAN", mlngTJAN, "TYOU", mintTYOU, "TANA", mintTANA)
         End Function
     End Class
 End Namespace

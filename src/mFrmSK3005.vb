@@ -1552,7 +1552,8 @@ Public Class mFrmSK3005
             .mintTENPO = gintIni店舗
             .mintTNMTNO = gintIni端末
             ' The delete and all inserts share one transaction. It is committed only when every
-            ' insert succeeds. The work rows are keyed by company, store and terminal.
+            ' insert succeeds, and rolled back otherwise. The work rows are keyed by company, store
+            ' and terminal.
             .mtrnOracle = mcnnMate.BeginTransaction
             '★　担当棚卸しワークの削除
             If .FncTANAKAN_Delete = True Then
@@ -1574,9 +1575,12 @@ Public Class mFrmSK3005
                 Next
                 If blnRtn = True Then
                     .mtrnOracle.Commit() 'コミット
+                Else
+                    .mtrnOracle.Rollback() 'ロールバック
                 End If
             Else
                 blnRtn = False
+                .mtrnOracle.Rollback() 'ロールバック
             End If
         End With
         Return blnRtn
@@ -1672,7 +1676,8 @@ Public Class mFrmSK3005
     '------------------------------------------------------------------------------------------
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
 
-        ' One report form is created per key press, and each branch shows it at most once.
+        ' One report form is created per key press, and each branch shows it at most once and
+        ' disposes it once it is closed.
         Dim clas As New mFrmRptPrint
         Dim intRtn As Integer
 
@@ -1692,6 +1697,7 @@ Public Class mFrmSK3005
                 Case 17
                     Dim frmset As New FrmSK3005_設定
                     frmset.ShowDialog()
+                    frmset.Dispose()
                     frmset = Nothing
                     .CntFP.cntsubFP_Disp(1)
                 Case 1    '終了
@@ -1709,6 +1715,7 @@ Public Class mFrmSK3005
                             ' preview, 2 is direct print, 3 is PDF.
                             gintPrintType = 1
                             clas.ShowDialog()
+                            clas.Dispose()
                             clas = Nothing
                         End If
                     End If
@@ -1719,6 +1726,7 @@ Public Class mFrmSK3005
                         If mdecRec_Cnt > 0 Then
                             gintPrintType = 2
                             clas.ShowDialog()
+                            clas.Dispose()
                             clas = Nothing
                         End If
                     End If
@@ -1739,6 +1747,7 @@ Public Class mFrmSK3005
                             If intRtn = 0 Then
                                 gintPrintType = 3
                                 clas.ShowDialog()
+                                clas.Dispose()
                                 clas = Nothing
                             End If
 

@@ -104,20 +104,26 @@ Public Class KeyTests
     End Sub
 
     <Fact>
-    Public Sub FailedSql_IsLoggedWithItsQuery()
+    Public Sub FailedSql_IsLogged_AndAFailedWorkTableWriteIsRolledBack()
         Dim strLog = IO.Path.Combine(Folder, "LOG", "SK_LOG.txt")
         IO.File.Delete(strLog)
         Sql("DELETE FROM TANAKAN; ALTER TABLE SYOHN RENAME TO SYOHN_X")
         Start()
         Try
             ConfirmLists()
-            Key(8)
-            Dim f = WaitForm(Of Form)("MessageBoxForm")
-            f.Invoke(Sub() f.Close())
-            Settle()
+            For Each strSQL In {"ALTER TABLE SYOHN_X RENAME TO SYOHN; ALTER TABLE TANAKAN RENAME TO TANAKAN_X", "ALTER TABLE TANAKAN_X RENAME TO TANAKAN"}
+                Key(8)
+                Dim f = WaitForm(Of Form)("MessageBoxForm")
+                f.Invoke(Sub() f.DialogResult = DialogResult.OK)
+                WaitFor(Function() Not f.Visible)
+                Settle()
+                Sql(strSQL)
+            Next
             Assert.Contains(IO.File.ReadAllLines(strLog, SJIS), Function(l) l.Contains(",SK3005,ERR,") AndAlso l.Contains("FROM SYOHN A"))
+            ' The failed work-table write was rolled back, so the next run can begin its transaction.
+            Assert.Contains(Csv(), Function(l) l.StartsWith("99999,"))
         Finally
-            Sql("ALTER TABLE SYOHN_X RENAME TO SYOHN")
+            Sql("ALTER TABLE IF EXISTS SYOHN_X RENAME TO SYOHN; ALTER TABLE IF EXISTS TANAKAN_X RENAME TO TANAKAN")
             Quit()
         End Try
     End Sub
