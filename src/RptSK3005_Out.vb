@@ -19,7 +19,7 @@ Public Class RptSK3005_Out
     ''' back to 0. That means the first detail of the report and of every brand is shaded, because 0
     ''' Mod 2 = 0.
     ''' </summary>
-    Private i As Integer = 1
+    Private mintStripe As Integer = 1
     Private mintGyo As Integer
     ''' <summary>
     ''' Read once, when the report is constructed, because field initialisers run inside New.
@@ -27,7 +27,7 @@ Public Class RptSK3005_Out
     ''' if it is Nothing at that point the constructor throws.
     ''' </summary>
     Private mintDataMax As Integer = gdtbMain.Rows.Count
-    Private mintDitailMax As Integer
+    Private mintDetailMax As Integer
     Private mintMaxPage As Integer
     Private mintPage As Integer
     Private mbln1LinePrint As Boolean
@@ -350,7 +350,7 @@ Public Class RptSK3005_Out
         Fields.Add("UKOSU")
         Fields.Add("SDATE")
         mintInitFlag = 0
-        i = 0
+        mintStripe = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -362,8 +362,8 @@ Public Class RptSK3005_Out
         Fields("SEQ").Value = Format(gobjCommDB.mintPrintSEQ_999, "#######0")
         Fields("DATE").Value = Format(Now, "印字日時 : yyyy年MM月dd日 HH:mm:ss")
         ' The progress bar's first slot is given the number of detail rows as its maximum.
-        mintDitailMax = mintDataMax
-        gcntFP.mcntFPintPbar(0) = mintDitailMax
+        mintDetailMax = mintDataMax
+        gcntFP.mcntFPintPbar(0) = mintDetailMax
     End Sub
 
     Private Sub RptSK3005_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
@@ -467,12 +467,12 @@ Public Class RptSK3005_Out
         Dim clrBack As System.Drawing.Color
         ' Example: counter values 0, 1, 2, 3 give shaded, plain, shaded, plain. The counter is
         ' advanced after the check.
-        If i Mod 2 = 0 Then
+        If mintStripe Mod 2 = 0 Then
             Detail.BackColor = System.Drawing.Color.Gainsboro
         Else
             Detail.BackColor = clrBack
         End If
-        i += 1
+        mintStripe += 1
     End Sub
 
     ''' <summary>
@@ -500,11 +500,11 @@ Public Class RptSK3005_Out
     End Sub
 
     ''' <summary>
-    ''' Handles GrpFMaker, the brand footer, despite its name. Resetting the stripe counter here
+    ''' Handles GrpFMaker, the brand footer. Resetting the stripe counter here
     ''' makes shading restart with each brand instead of running on across brand boundaries.
     ''' </summary>
-    Private Sub GroupFooter2_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFMaker.Format
-        i = 0
+    Private Sub GrpFMaker_Format(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpFMaker.Format
+        mintStripe = 0
     End Sub
 
     Private Sub GrpHead_BeforePrint(ByVal sender As Object, ByVal e As System.EventArgs) Handles GrpHead.BeforePrint
@@ -526,7 +526,7 @@ Public Class RptSK3005_Out
         Dim intI As Integer
         Dim strSort As String = " POSY "
 
-        subdtbTilet_New_Set(dtbTitle)
+        subdtbTitle_New_Set(dtbTitle)
         ' intJ ends as the index of the last condition row added, not as a count. If no item is
         ' enabled it stays -1, and the 0 To intJ loop in Sub検索条件設定 never runs.
         intJ = -1
@@ -596,7 +596,7 @@ Public Class RptSK3005_Out
     ''' Defines the condition table. Each row carries a display name, a sort position, the From and
     ''' To texts, and whether To is printed (1) or not.
     ''' </summary>
-    Private Sub subdtbTilet_New_Set(ByRef dtbtitle As DataTable)
+    Private Sub subdtbTitle_New_Set(ByRef dtbtitle As DataTable)
         dtbtitle.Clear()
         dtbtitle.Columns.Add("NAME", GetType(String))
         dtbtitle.Columns.Add("POSY", GetType(Integer))
