@@ -33,7 +33,7 @@ Namespace Frmプリント範囲
         End Structure
 
         Public Structure CommandData
-            Public mstrConnand As String
+            Public mstrCommand As String
         End Structure
 
         Public Structure ボックス項目Data

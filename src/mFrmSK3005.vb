@@ -355,15 +355,15 @@ Public Class mFrmSK3005
         If objFrmプリント範囲.gudtラジオボックス項目Data(Index).mintFlag = 1 Then           '処理対象である場合
             ' An empty argument also compares equal to Nothing here. Empty, non-numeric, 0 and
             ' out-of-range values all select option 6, and only 1 to 6 select their own option.
-            If gudtCommandData(1).mstrConnand = Nothing Then '委託を設定してください。 ０－９
+            If gudtCommandData(1).mstrCommand = Nothing Then '委託を設定してください。 ０－９
                 objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
             Else
-                If Not IsNumeric(gudtCommandData(1).mstrConnand) Then
+                If Not IsNumeric(gudtCommandData(1).mstrCommand) Then
                     objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
-                ElseIf CInt(gudtCommandData(1).mstrConnand) = 0 Then
+                ElseIf CInt(gudtCommandData(1).mstrCommand) = 0 Then
                     objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm6_Chk = True
                 Else
-                    Select Case CInt(gudtCommandData(1).mstrConnand)
+                    Select Case CInt(gudtCommandData(1).mstrCommand)
                         Case 1 : objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm1_Chk = True : Exit Select
                         Case 2 : objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm2_Chk = True : Exit Select
                         Case 3 : objFrmプリント範囲.gudtラジオボックス項目Data(Index).mblnchkNm3_Chk = True : Exit Select
@@ -388,11 +388,11 @@ Public Class mFrmSK3005
 
         For intI = 0 To strData.GetUpperBound(0)
             Select Case intI
-                Case 0 : gudtCommandData(1).mstrConnand = strData(0) '委託
-                Case 1 : gudtCommandData(2).mstrConnand = strData(1) 'レポート
-                Case 2 : gudtCommandData(3).mstrConnand = strData(2) 'レジ番号
-                Case 3 : gudtCommandData(4).mstrConnand = strData(3) '棚番号
-                Case 4 : gudtCommandData(5).mstrConnand = strData(4) '明細
+                Case 0 : gudtCommandData(1).mstrCommand = strData(0) '委託
+                Case 1 : gudtCommandData(2).mstrCommand = strData(1) 'レポート
+                Case 2 : gudtCommandData(3).mstrCommand = strData(2) 'レジ番号
+                Case 3 : gudtCommandData(4).mstrCommand = strData(3) '棚番号
+                Case 4 : gudtCommandData(5).mstrCommand = strData(4) '明細
             End Select
         Next
 

@@ -26,7 +26,7 @@ Public Class StartTests
         Start()
         Try
             ' The runner's own argument is the command line here: not a number from 1 to 6, so option 6.
-            Assert.Equal(Split(Command(), ",")(0), gudtCommandData(1).mstrConnand)
+            Assert.Equal(Split(Command(), ",")(0), gudtCommandData(1).mstrCommand)
             Assert.True(Dlg.rbn2_6.Visible AndAlso Dlg.rbn2_6.Checked)
             Assert.False(Dlg.rbn2_3.Checked)
         Finally
