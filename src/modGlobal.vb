@@ -54,7 +54,6 @@ Public Module modGlobal
 #Region "値"
     Public gstrPGMID As String = "SK3005"
     Public gstrVER As String = "Ver 1.00"
-    Public gstrName As String
     Public gHeaderTitle As String
     Public gstrPrinterNm As String
     Public gstrAPL_PATH As String

@@ -1,5 +1,5 @@
 ''' <summary>
-''' The figures of the two aggregation runs, over rows made here for one product (issue 7's example) and one
+''' The figures of the two aggregation runs, over rows made here for one product and one
 ''' that is deleted from the master, around a chosen date D in the month before this one.
 ''' </summary>
 Public Class AggregationTests
